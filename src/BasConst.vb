@@ -998,18 +998,6 @@ Module BasConst
     Public PD_PRINTIMAGE_COLOR_POSITIONGAID As Color = Color.Cyan
     Public PD_PRINTIMAGE_COLOR_OUTSIDE As Color = Color.Purple
 
-    ''' <summary>
-    ''' One shared connection per database for the whole process, created without a connection
-    ''' string. It must be given CN_PROVIDER plus a file path before Open; with an empty connection
-    ''' string, Open throws InvalidOperationException.
-    ''' </summary>
-    Public PDCONNECTION_PJOB As New OleDb.OleDbConnection                              'データコネクション
-    Public PDCONNECTION_POST As New OleDb.OleDbConnection                              'データコネクション
-
-    Public PD_connection_DATA As New OleDb.OleDbConnection                              'データコネクション
-    Public PD_connection_WORK As New OleDb.OleDbConnection                              'ワークコネクション
-
-    Public PDCONNECTION_HOJYO As New OleDb.OleDbConnection                              'データコネクション
     Public PD_SYSTEMTABLE_CHECK As Boolean = False                                      'DBテーブル項目チェック
     Public PD_DATAFOLDER_CHECK As Boolean = False
     Public PD_DATATABLE_SECTIONSET As DataTable = Nothing

@@ -5,6 +5,19 @@ Imports System.Data.SqlClient
 Imports System.Data.OleDb
 
 Module basOledb
+    ''' <summary>
+    ''' One shared connection per database for the whole process, created without a connection
+    ''' string. It must be given CN_PROVIDER plus a file path before Open; with an empty connection
+    ''' string, Open throws InvalidOperationException.
+    ''' </summary>
+    Public PDCONNECTION_PJOB As New OleDb.OleDbConnection                              'データコネクション
+    Public PDCONNECTION_POST As New OleDb.OleDbConnection                              'データコネクション
+
+    Public PD_connection_DATA As New OleDb.OleDbConnection                              'データコネクション
+    Public PD_connection_WORK As New OleDb.OleDbConnection                              'ワークコネクション
+
+    Public PDCONNECTION_HOJYO As New OleDb.OleDbConnection                              'データコネクション
+
     '現在の接続にテーブルが存在するかのチェック
     Public Function PF_SETMDB_TABLEEXISTS(ByVal Be_Tbl As String, setConnection As OleDbConnection) As Boolean
 
