@@ -76,29 +76,20 @@ ssize_t readlink(const char *p, char *out, size_t size)
     return next(conv(p, buf1), out, size);
 }
 
-int open(const char *p, int flags, ...)
-{
-    va_list ap;
-    mode_t mode;
+#define WRAPOPEN(name)                                                    \
+    int name(const char *p, int flags, ...)                               \
+    {                                                                     \
+        va_list ap;                                                       \
+        mode_t mode;                                                      \
+        NEXT(name);                                                       \
+        va_start(ap, flags);                                              \
+        mode = va_arg(ap, mode_t);                                        \
+        va_end(ap);                                                       \
+        return next(conv(p, buf1), flags, mode);                          \
+    }
 
-    NEXT(open);
-    va_start(ap, flags);
-    mode = va_arg(ap, mode_t);
-    va_end(ap);
-    return next(conv(p, buf1), flags, mode);
-}
-
-int open64(const char *p, int flags, ...)
-{
-    va_list ap;
-    mode_t mode;
-
-    NEXT(open64);
-    va_start(ap, flags);
-    mode = va_arg(ap, mode_t);
-    va_end(ap);
-    return next(conv(p, buf1), flags, mode);
-}
+WRAPOPEN(open)
+WRAPOPEN(open64)
 
 int mkdir(const char *p, mode_t mode)
 {
