@@ -6,6 +6,7 @@ set -e
 cd "$(dirname "$0")"
 ./build.sh tests/run
 RUN="$(pwd)/tests/run"
+rm -rf "$RUN/app-pristine"
 dotnet build -nologo -v q tests/IxriVia.Tests.vbproj
 passed=0; failed=0
 for name in $(grep -h -A1 '<Fact>' tests/*.vb | sed -n 's/.*Public Sub \([A-Za-z_0-9]*\).*/\1/p'); do

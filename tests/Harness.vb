@@ -12,7 +12,7 @@ Public MustInherit Class Harness
 
     Public Shared ReadOnly RunDir As String = Environment.GetEnvironmentVariable("IXRIVIA_RUN")
     Public Shared ReadOnly AppDir As String = Path.Combine(RunDir, "app")
-    Private Shared ReadOnly Pristine As String = Path.Combine(Path.GetTempPath(), "ixrivia-app-" & Guid.NewGuid().ToString("N"))
+    Private Shared ReadOnly Pristine As String = Path.Combine(RunDir, "app-pristine")
     Protected ReadOnly WorkDir As String = Path.Combine(Path.GetTempPath(), "ixrivia-c-" & Guid.NewGuid().ToString("N"))
     Protected ReadOnly Served As String
     Protected ReadOnly Boxes As New List(Of String)
@@ -26,6 +26,7 @@ Public MustInherit Class Harness
         Environment.SetEnvironmentVariable("no_proxy", "127.0.0.1,localhost")
         AddHandler AppDomain.CurrentDomain.AssemblyResolve,
             Function(s, e) If(New AssemblyName(e.Name).Name = "IxriVia", Assembly.LoadFrom(Path.Combine(AppDir, "IxriVia.exe")), Nothing)
+        If Directory.Exists(Pristine) Then Return
         Directory.CreateDirectory(Pristine)
         For Each f As String In Directory.GetFiles(AppDir)
             File.Copy(f, Path.Combine(Pristine, Path.GetFileName(f)))
@@ -155,6 +156,33 @@ Public MustInherit Class Harness
         Steps.RemoveAt(0)
         If Not [step]() Then Steps.Insert(0, [step])
     End Sub
+
+    ''' <summary>Starts the real IxriVia.exe in a child process, for the paths that end the process.</summary>
+    Protected Function StartProgram(ParamArray args As String()) As Process
+        Return Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(AppDir, "IxriVia.exe") & """ " & String.Join(" ", args)) With {.UseShellExecute = False, .RedirectStandardOutput = True, .WorkingDirectory = WorkDir})
+    End Function
+
+    ''' <summary>Clicks the shown X window (a form, box or button of a child process) of this name.</summary>
+    Protected Shared Sub XClick(name As String)
+        Dim limit As Date = Now.AddSeconds(20)
+        Do
+            For Each id As String In XDo("search --onlyvisible --name .").Split({vbLf}, StringSplitOptions.RemoveEmptyEntries)
+                If XDo("getwindowname " & id).TrimEnd() = name Then
+                    XDo("mousemove --window " & id & " 4 4 click 1")
+                    Return
+                End If
+            Next
+            If Now > limit Then Throw New TimeoutException(name)
+            Threading.Thread.Sleep(200)
+        Loop
+    End Sub
+
+    Private Shared Function XDo(args As String) As String
+        Dim p As Process = Process.Start(New ProcessStartInfo("env", "LANG=C.UTF-8 LD_PRELOAD= xdotool " & args) With {.UseShellExecute = False, .RedirectStandardOutput = True, .StandardOutputEncoding = Text.Encoding.UTF8})
+        Dim out As String = p.StandardOutput.ReadToEnd()
+        p.WaitForExit()
+        Return out
+    End Function
 
     ''' <summary>Runs the message loop until the condition holds (20 s at most).</summary>
     Protected Shared Sub WaitFor(condition As Func(Of Boolean))

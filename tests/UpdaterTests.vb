@@ -85,4 +85,34 @@ Public Class UpdaterTests
             Directory.Delete(chosen, True)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub Close_button_ends_the_program()
+        StartServer()
+        Dim p As Process = StartProgram()
+        XClick("終了")
+        Assert.True(p.WaitForExit(20000))
+    End Sub
+
+    <Fact>
+    Public Sub LoadErr_ends_the_program_when_the_server_has_no_version_file()
+        File.Delete(Path.Combine(Served, "TorbenorVer.txt"))
+        StartServer()
+        Dim p As Process = StartProgram()
+        XClick(Msg("fRUUpdate", "Form", "MsgBox[@Index='LoadErr']", "Title"))
+        XClick("OK")
+        Assert.True(p.WaitForExit(20000))
+    End Sub
+
+    <Fact>
+    Public Sub Update_started_with_autoret_restarts_the_main_program_with_UpdateSystem_Ret()
+        StartServer()
+        Dim p As Process = StartProgram("/torbenor-ap-autoret")
+        XClick("バージョンアップ実行")
+        XClick("Yes")
+        XClick("OK")
+        XClick("Yes")
+        Assert.True(p.WaitForExit(20000))
+        Assert.Contains("Torbenor-AP 1.1.0.0 /UpdateSystem-Ret", p.StandardOutput.ReadToEnd())
+    End Sub
 End Class
