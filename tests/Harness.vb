@@ -115,12 +115,13 @@ Public MustInherit Class Harness
                End Function
     End Function
 
-    ''' <summary>Clicks a button of an open screen.</summary>
+    ''' <summary>Clicks a button of an open screen, from the message loop, since the click may
+    ''' open a modal window in which Mono fires no further tick of a timer still in its handler.</summary>
     Protected Shared Function Press(screen As String, button As String) As Func(Of Boolean)
         Return Function()
                    Dim f As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(x) x.Name = screen AndAlso x.Visible)
                    If f Is Nothing Then Return False
-                   Find(Of Button)(f, button).PerformClick()
+                   f.BeginInvoke(New Action(AddressOf Find(Of Button)(f, button).PerformClick))
                    Return True
                End Function
     End Function

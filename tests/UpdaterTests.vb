@@ -115,4 +115,103 @@ Public Class UpdaterTests
         Assert.True(p.WaitForExit(20000))
         Assert.Contains("Torbenor-AP 1.1.0.0 /UpdateSystem-Ret", p.StandardOutput.ReadToEnd())
     End Sub
+
+    <Fact>
+    Public Sub Offline_start_without_the_version_file_in_the_chosen_folder_says_LocalFileErr_and_ends()
+        Dim p As Process = StartProgram()
+        XClick("OK")
+        XClick(Msg("fRUUpdate", "Form", "MsgBox[@Index='LocalFileErr']", "Title"))
+        XClick("OK")
+        Assert.True(p.WaitForExit(20000))
+    End Sub
+
+    ''' <summary>Serves the package on port 8766 and holds the second half until released.</summary>
+    Private Function HeldDownload() As Threading.ManualResetEvent
+        Dim release As New Threading.ManualResetEvent(False)
+        Dim listener As New Net.HttpListener
+        listener.Prefixes.Add("http://127.0.0.1:8766/")
+        listener.Start()
+        Threading.Tasks.Task.Run(
+            Sub()
+                Dim context As Net.HttpListenerContext = listener.GetContext()
+                Dim data As Byte() = File.ReadAllBytes(Path.Combine(Served, "Torbenor-Update.zip"))
+                Try
+                    context.Response.ContentLength64 = data.Length
+                    context.Response.OutputStream.Write(data, 0, data.Length \ 2)
+                    context.Response.OutputStream.Flush()
+                    release.WaitOne(30000)
+                    context.Response.OutputStream.Write(data, data.Length \ 2, data.Length - data.Length \ 2)
+                    context.Response.Close()
+                Catch ex As Exception
+                End Try
+                listener.Close()
+            End Sub)
+        Return release
+    End Function
+
+    <Fact>
+    Public Sub Cancel_during_a_download_stops_it_on_Yes_and_lets_it_finish_on_No()
+        Dim xml As String = Path.Combine(AppDir, "TorbenorRun.xml")
+        File.WriteAllText(xml, File.ReadAllText(xml).Replace("127.0.0.1:8765/Torbenor-Update.zip", "127.0.0.1:8766/Torbenor-Update.zip"))
+        StartServer()
+        Dim f = Screen()
+
+        Dim release = HeldDownload()
+        Answer(Box("Yes"), Press("dRUProgres", "buttonCancel"), Box("Yes"), Box("OK"))
+        Click(f, "buttonRun")
+        WaitFor(Function() Boxes.Count = 3)
+        release.Set()
+        Assert.Equal(Msg("dRUProgres", "Control", "Item[@Index='buttonCancel']", "MsgBox[@Index='Cancel']", "Text"), Boxes.Last())
+        Assert.False(File.Exists(Path.Combine(Backups().Single(), "_Update.log")))
+        Assert.Equal("1.0.0.0", Installed())
+
+        Boxes.Clear()
+        release = HeldDownload()
+        Answer(Box("Yes"), Press("dRUProgres", "buttonCancel"), Box("No"), Function() release.Set(), Box("OK"))
+        f = Screen()
+        Click(f, "buttonRun")
+        Assert.Equal(Msg("dRUProgres", "Form", "MsgBox[@Index='Complet']", "Text"), Boxes.Last())
+        Assert.Equal("1.1.0.0", Installed())
+    End Sub
+
+    <Fact>
+    Public Sub Version_down_lists_logged_backups_newest_first_and_restores_the_chosen_one()
+        StartServer()
+        Dim f = Screen()
+        Answer(Box("Yes"), Box("OK"))
+        Click(f, "buttonRun")
+        Dim root As String = Path.GetDirectoryName(Backups().Single())
+        Directory.CreateDirectory(Path.Combine(root, "20200101000000_V0.9.0.0", "UpdateBefore"))
+        File.WriteAllText(Path.Combine(root, "20200101000000_V0.9.0.0", "_Update.log"), "")
+        Directory.CreateDirectory(Path.Combine(root, "20991231000000_V9.9.9.9", "UpdateBefore"))
+        Answer(Box("OK"))
+        f = Screen()
+
+        Dim listed As New List(Of String)
+        Dim list As ListView = Nothing
+        Answer(Function()
+                   Dim d As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(x) x.Name = "fRUDownList" AndAlso x.Visible)
+                   If d Is Nothing Then Return False
+                   list = Find(Of ListView)(d, "listFolder")
+                   listed.AddRange(list.Items.Cast(Of ListViewItem).Select(Function(i) i.Text & " " & i.SubItems(1).Text))
+                   Return Press("fRUDownList", "buttonRun")()
+               End Function, Box("OK"),
+               Function()
+                   list.Items(0).Selected = True
+                   Return Press("fRUDownList", "buttonRun")()
+               End Function, Box("No"),
+               Press("fRUDownList", "buttonRun"), Box("Yes"), Box("OK"), Press("fRUDownList", "buttonClose"))
+        Boxes.Clear()
+        Click(f, "buttonDown")
+
+        Assert.Equal(2, listed.Count)
+        Assert.Matches("^\d{4}/\d\d/\d\d \d\d:\d\d:\d\d 1\.0\.0\.0$", listed(0))
+        Assert.Equal("2020/01/01 00:00:00 0.9.0.0", listed(1))
+        Dim run As String = Msg("fRUDownList", "Control", "Item[@Index='buttonRun']", "MsgBox[@Index='Run']", "Text")
+        Assert.Equal({Msg("fRUDownList", "Control", "Item[@Index='buttonRun']", "MsgBox[@Index='SelectNothing']", "Text"),
+                      listed(0).Substring(0, 19) & run, listed(0).Substring(0, 19) & run,
+                      Msg("fRUDownList", "Control", "Item[@Index='buttonRun']", "MsgBox[@Index='Complet']", "Text")}, Boxes)
+        Assert.Equal("1.0.0.0", Installed())
+        Assert.True(File.Exists(Path.Combine(AppDir, "IxriVia.exe")))
+    End Sub
 End Class
