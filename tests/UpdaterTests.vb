@@ -95,13 +95,38 @@ Public Class UpdaterTests
     End Sub
 
     <Fact>
-    Public Sub LoadErr_ends_the_program_when_the_server_has_no_version_file()
+    Public Sub LoadErr_ends_the_program_when_the_version_file_is_not_served_or_its_URL_is_missing()
         File.Delete(Path.Combine(Served, "TorbenorVer.txt"))
         StartServer()
         Dim p As Process = StartProgram()
         XClick(Msg("fRUUpdate", "Form", "MsgBox[@Index='LoadErr']", "Title"))
         XClick("OK")
         Assert.True(p.WaitForExit(20000))
+
+        Dim xml As String = Path.Combine(AppDir, "TorbenorRun.xml")
+        File.WriteAllText(xml, Text.RegularExpressions.Regex.Replace(File.ReadAllText(xml), "<SystemCheck>.*</SystemCheck>", ""))
+        p = StartProgram()
+        XClick(Msg("fRUUpdate", "Form", "MsgBox[@Index='LoadErr']", "Title"))
+        XClick("OK")
+        Assert.True(p.WaitForExit(20000))
+    End Sub
+
+    <Fact>
+    Public Sub Versions_compare_by_number_whatever_their_width()
+        Offer("01.00.00.01", Notes)
+        StartServer()
+        Screen()
+        Assert.Empty(Boxes)
+    End Sub
+
+    <Fact>
+    Public Sub Missing_xml_nodes_give_Nothing_silently_and_a_message_box_an_error_box_answered_No()
+        Dim xml As String = Path.Combine(AppDir, "TorbenorRun.xml")
+        Assert.Null(IxriVia.basXML.PF_GETXMLSELECTNODESINNERTEXT(xml, "DspMessage", "fRUUpdate", "Form", "Missing"))
+        Assert.Empty(Boxes)
+        Answer(Box("OK"))
+        Assert.Equal(MsgBoxResult.No, IxriVia.basXML.ShowXmlMessageBox(xml, "DspMessage", "fRUUpdate", "Form", "MsgBox[@Index='Missing']"))
+        Assert.StartsWith("メッセージボックス内容の取得に失敗しました。", Boxes.Single())
     End Sub
 
     <Fact>
