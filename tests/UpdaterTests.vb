@@ -150,13 +150,17 @@ Public Class UpdaterTests
         Assert.True(p.WaitForExit(20000))
     End Sub
 
-    ''' <summary>Serves the package on port 8766 and holds the second half until released.</summary>
+    Private Held As Threading.Tasks.Task
+
+    ''' <summary>Serves the package on port 8766 and holds the second half until released; waits
+    ''' first until the listener of the hold before is closed, as Mono takes a prefix only once.</summary>
     Private Function HeldDownload() As Threading.ManualResetEvent
+        If Held IsNot Nothing Then Assert.True(Held.Wait(30000))
         Dim release As New Threading.ManualResetEvent(False)
         Dim listener As New Net.HttpListener
         listener.Prefixes.Add("http://127.0.0.1:8766/")
         listener.Start()
-        Threading.Tasks.Task.Run(
+        Held = Threading.Tasks.Task.Run(
             Sub()
                 Dim context As Net.HttpListenerContext = listener.GetContext()
                 Dim data As Byte() = File.ReadAllBytes(Path.Combine(Served, "Torbenor-Update.zip"))
