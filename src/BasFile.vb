@@ -162,7 +162,7 @@ Module BasFile
                             If Not PF_TABLE_FIELDCHECK(strTableName, "ImgTransparent", 0, Nothing) Then
                                 Try
                                     PD_command_DATA.CommandText = String.Format(strSqlAlter, strTableName)
-                                    PD_command_DATA.ExecuteNonQueryAsync()
+                                    PD_command_DATA.ExecuteNonQuery()
                                 Catch ex As Exception
 
                                 End Try
@@ -179,7 +179,8 @@ Module BasFile
 
             ' NextPrintNo acts as the marker for this whole block. The steps must stay in order:
             ' add the new columns, copy hNextCk and hNextNo into them, then drop the old columns.
-            ' Dropping first would lose the values.
+            ' Dropping first would lose the values. The copy runs synchronously, so a failed copy
+            ' leaves PS_VERUP with its error before the old columns are dropped.
             If Not PF_TABLE_FIELDCHECK("PLTable", "NextPrintNo", 0, Nothing) Then
                 PD_command_DATA.CommandText = "ALTER TABLE PLTable ADD COLUMN NextPrintNo INTEGER DEFAULT 0"
                 PD_command_DATA.ExecuteNonQueryAsync()
@@ -188,7 +189,7 @@ Module BasFile
                 PD_command_DATA.CommandText = "ALTER TABLE PLTable ADD COLUMN UpdateName NVARCHAR(50) NULL"
                 PD_command_DATA.ExecuteNonQueryAsync()
                 PD_command_DATA.CommandText = "UPDATE PLTable SET PLTable.NextPrintCheck = [hNextCk], PLTable.NextPrintNo = [hNextNo];"
-                PD_command_DATA.ExecuteNonQueryAsync()
+                PD_command_DATA.ExecuteNonQuery()
                 PD_command_DATA.CommandText = "ALTER TABLE PLTable Drop COLUMN hNextCk"
                 PD_command_DATA.ExecuteNonQueryAsync()
                 PD_command_DATA.CommandText = "ALTER TABLE PLTable Drop COLUMN hNextNo"
@@ -230,7 +231,7 @@ Module BasFile
                 PD_command_DATA.ExecuteNonQueryAsync()
                 Try
                     PD_command_DATA.CommandText = "Alter Table PLPrinter Add Column DriverData LONGBINARY Null"
-                    PD_command_DATA.ExecuteNonQueryAsync()
+                    PD_command_DATA.ExecuteNonQuery()
                 Catch ex As Exception
 
                 End Try
@@ -323,7 +324,7 @@ Module BasFile
                         Case "PPImg", "PLImg"
                             Try
                                 PD_command_DATA.CommandText = String.Format(strSqlAlter, strTableName)
-                                PD_command_DATA.ExecuteNonQueryAsync()
+                                PD_command_DATA.ExecuteNonQuery()
                             Catch ex As Exception
 
                             End Try
@@ -349,7 +350,7 @@ Module BasFile
                 If blResult = False Then
                     Try
                         PD_command_DATA.CommandText = "Alter Table SMCARDFORM Alter Column CtlType Integer Default 0"
-                        PD_command_DATA.ExecuteNonQueryAsync()
+                        PD_command_DATA.ExecuteNonQuery()
                         '--------------------------
                     Catch ex2 As Exception
 
@@ -430,7 +431,7 @@ Module BasFile
             If PF_TABLEEXISTS("PPPrinter", 0, Nothing, True) Then
                 Try
                     PD_command_DATA.CommandText = "Alter Table PPPrinter Alter Column margintop Single Default 0"
-                    PD_command_DATA.ExecuteNonQueryAsync()
+                    PD_command_DATA.ExecuteNonQuery()
 
 
                 Catch ex As Exception
@@ -440,7 +441,7 @@ Module BasFile
             If PF_TABLEEXISTS("PLPrinter", 0, Nothing, True) Then
                 Try
                     PD_command_DATA.CommandText = "Alter Table PLPrinter Alter Column margintop Single Default 0"
-                    PD_command_DATA.ExecuteNonQueryAsync()
+                    PD_command_DATA.ExecuteNonQuery()
 
 
                 Catch ex As Exception
@@ -457,17 +458,17 @@ Module BasFile
             If PF_TABLEEXISTS("PPTable", 0, Nothing, True) Then
                 Try
                     PD_command_DATA.CommandText = "Alter Table PPTable ADD Column Required NVARCHAR(250) NULL"
-                    PD_command_DATA.ExecuteNonQueryAsync()
+                    PD_command_DATA.ExecuteNonQuery()
 
 
                 Catch ex As Exception
 
                 End Try
             End If
-            If PF_TABLEEXISTS("PLPrinter", 0, Nothing, True) Then
+            If PF_TABLEEXISTS("PLTable", 0, Nothing, True) Then
                 Try
                     PD_command_DATA.CommandText = "Alter Table PLTable add Column  Required NVARCHAR(250) NULL"
-                    PD_command_DATA.ExecuteNonQueryAsync()
+                    PD_command_DATA.ExecuteNonQuery()
 
 
                 Catch ex As Exception
@@ -484,7 +485,7 @@ Module BasFile
             If PF_TABLEEXISTS("SMMask", 0, Nothing, True) Then
                 Try
                     PD_command_DATA.CommandText = "Alter Table SMMask ADD Column F_Simplicity NVARCHAR(10) NULL"
-                    PD_command_DATA.ExecuteNonQueryAsync()
+                    PD_command_DATA.ExecuteNonQuery()
 
 
                 Catch ex As Exception
@@ -501,7 +502,7 @@ Module BasFile
             If PF_TABLEEXISTS("PPTable", 0, Nothing, True) Then
                 Try
                     PD_command_DATA.CommandText = "Alter Table PPTable ADD Column Invisible bit  Default 0"
-                    PD_command_DATA.ExecuteNonQueryAsync()
+                    PD_command_DATA.ExecuteNonQuery()
 
 
                 Catch ex As Exception
@@ -511,7 +512,7 @@ Module BasFile
             If PF_TABLEEXISTS("PLTable", 0, Nothing, True) Then
                 Try
                     PD_command_DATA.CommandText = "Alter Table PLTable ADD Column Invisible bit  Default 0"
-                    PD_command_DATA.ExecuteNonQueryAsync()
+                    PD_command_DATA.ExecuteNonQuery()
 
                 Catch ex As Exception
 
@@ -526,7 +527,7 @@ Module BasFile
 
             Try
                 PD_command_DATA.CommandText = "ALTER TABLE SWInOut ADD COLUMN InOutSpaceCut BIT DEFAULT 0"
-                PD_command_DATA.ExecuteNonQueryAsync()
+                PD_command_DATA.ExecuteNonQuery()
 
             Catch ex As Exception
 
@@ -535,7 +536,7 @@ Module BasFile
 
             Try
                 PD_command_DATA.CommandText = "ALTER TABLE SWInOut ADD COLUMN InOutDigitCut BIT DEFAULT 0"
-                PD_command_DATA.ExecuteNonQueryAsync()
+                PD_command_DATA.ExecuteNonQuery()
 
             Catch ex As Exception
 
@@ -549,7 +550,7 @@ Module BasFile
 
             Try
                 PD_command_DATA.CommandText = "ALTER TABLE SWInOut ADD COLUMN InOutFieldCut BIT DEFAULT 0"
-                PD_command_DATA.ExecuteNonQueryAsync()
+                PD_command_DATA.ExecuteNonQuery()
 
             Catch ex As Exception
 
@@ -572,25 +573,25 @@ Module BasFile
                 End If
                 Try
                     PD_command_DATA.CommandText = "Alter Table " & strTableName & " Drop Column ImgTransparent"
-                    PD_command_DATA.ExecuteNonQueryAsync()
+                    PD_command_DATA.ExecuteNonQuery()
                 Catch ex As Exception
 
                 End Try
                 Try
                     PD_command_DATA.CommandText = "ALTER TABLE " & strTableName & " ADD COLUMN AutoNo INTEGER IDENTITY(1,1)"
-                    PD_command_DATA.ExecuteNonQueryAsync()
+                    PD_command_DATA.ExecuteNonQuery()
                 Catch ex As Exception
 
                 End Try
                 Try
                     PD_command_DATA.CommandText = "ALTER TABLE " & strTableName & " ADD CONSTRAINT AutoNo PRIMARY KEY(AutoNo)"
-                    PD_command_DATA.ExecuteNonQueryAsync()
+                    PD_command_DATA.ExecuteNonQuery()
                 Catch ex As Exception
 
                 End Try
                 Try
                     PD_command_DATA.CommandText = "Alter Table " & strTableName & " ADD Column ImgTransparent bit  Default 0"
-                    PD_command_DATA.ExecuteNonQueryAsync()
+                    PD_command_DATA.ExecuteNonQuery()
                 Catch ex As Exception
 
                 End Try
@@ -607,31 +608,31 @@ Module BasFile
                     Case "PPImg", "PLImg"
                         Try
                             PD_command_DATA.CommandText = "Alter Table " & strTableName & " Alter Column ImgFontSize Single Default 0"
-                            PD_command_DATA.ExecuteNonQueryAsync()
+                            PD_command_DATA.ExecuteNonQuery()
                         Catch ex As Exception
 
                         End Try
                         Try
                             PD_command_DATA.CommandText = "Alter Table " & strTableName & " Alter Column ImgLine Integer Default 0"
-                            PD_command_DATA.ExecuteNonQueryAsync()
+                            PD_command_DATA.ExecuteNonQuery()
                         Catch ex As Exception
 
                         End Try
                         Try
                             PD_command_DATA.CommandText = "Alter Table " & strTableName & " Alter Column ImgBarElementWidth Single Default 0"
-                            PD_command_DATA.ExecuteNonQueryAsync()
+                            PD_command_DATA.ExecuteNonQuery()
                         Catch ex As Exception
 
                         End Try
                         Try
                             PD_command_DATA.CommandText = "Alter Table " & strTableName & " Alter Column ImgBarWidth Single Default 0"
-                            PD_command_DATA.ExecuteNonQueryAsync()
+                            PD_command_DATA.ExecuteNonQuery()
                         Catch ex As Exception
 
                         End Try
                         Try
                             PD_command_DATA.CommandText = "Alter Table " & strTableName & " Alter Column ImgBarCharGap Single Default 0"
-                            PD_command_DATA.ExecuteNonQueryAsync()
+                            PD_command_DATA.ExecuteNonQuery()
                         Catch ex As Exception
 
                         End Try
@@ -654,14 +655,14 @@ Module BasFile
                 End If
                 Try
                     PD_command_DATA.CommandText = "Alter Table " & strTableName & " Add Column LinkageSetting Long Default 0"
-                    PD_command_DATA.ExecuteNonQueryAsync()
+                    PD_command_DATA.ExecuteNonQuery()
                 Catch ex As Exception
 
                 End Try
 
                 Try
                     PD_command_DATA.CommandText = "ALTER TABLE " & strTableName & " ADD Column OutputPrinter Bit Default 1"
-                    PD_command_DATA.ExecuteNonQueryAsync()
+                    PD_command_DATA.ExecuteNonQuery()
                 Catch ex As Exception
 
                 End Try
@@ -670,7 +671,7 @@ Module BasFile
                     ' Existing rows get the same values as the new column defaults, set explicitly
                     ' here.
                     PD_command_DATA.CommandText = "Update " & strTableName & " Set LinkageSetting = 0, OutputPrinter = True"
-                    PD_command_DATA.ExecuteNonQueryAsync()
+                    PD_command_DATA.ExecuteNonQuery()
                 Catch ex As Exception
 
                 End Try
@@ -680,13 +681,13 @@ Module BasFile
                     ' Access SQL. The next Update fills existing Null Class values with the same
                     ' value.
                     PD_command_DATA.CommandText = "ALTER TABLE " & strTableName & " ALTER Class SET DEFAULT " & Chr(34) & "1234567890" & Chr(34)
-                    PD_command_DATA.ExecuteNonQueryAsync()
+                    PD_command_DATA.ExecuteNonQuery()
                 Catch ex As Exception
 
                 End Try
                 Try
                     PD_command_DATA.CommandText = "Update " & strTableName & " Set Class = 1234567890 Where IsNull(Class)"
-                    PD_command_DATA.ExecuteNonQueryAsync()
+                    PD_command_DATA.ExecuteNonQuery()
                 Catch ex As Exception
 
                 End Try
@@ -708,7 +709,7 @@ Module BasFile
             PD_SQLWORK &= "LinkageCode Byte Null Default 0)"
             Try
                 PD_command_DATA.CommandText = PD_SQLWORK
-                PD_command_DATA.ExecuteNonQueryAsync()
+                PD_command_DATA.ExecuteNonQuery()
             Catch ex As Exception
 
             End Try
@@ -724,7 +725,7 @@ Module BasFile
             PD_SQLWORK &= "LinkageValue NvarChar(255) Null)"
             Try
                 PD_command_DATA.CommandText = PD_SQLWORK
-                PD_command_DATA.ExecuteNonQueryAsync()
+                PD_command_DATA.ExecuteNonQuery()
             Catch ex As Exception
 
             End Try
@@ -738,19 +739,19 @@ Module BasFile
 
             Try
                 PD_command_DATA.CommandText = "Alter TABLE SWDataLinkage Add Column LinkageAlertTime Single Default 0"
-                PD_command_DATA.ExecuteNonQueryAsync()
+                PD_command_DATA.ExecuteNonQuery()
             Catch ex As Exception
 
             End Try
             Try
                 PD_command_DATA.CommandText = "Alter TABLE SWDataLinkage Add Column LinkageTimeStampField Long Default -1"
-                PD_command_DATA.ExecuteNonQueryAsync()
+                PD_command_DATA.ExecuteNonQuery()
             Catch ex As Exception
 
             End Try
             Try
                 PD_command_DATA.CommandText = "Update SWDataLinkage Set LinkageTimeStampField = -1, LinkageAlertTime = 0"
-                PD_command_DATA.ExecuteNonQueryAsync()
+                PD_command_DATA.ExecuteNonQuery()
             Catch ex As Exception
 
             End Try
@@ -765,7 +766,7 @@ Module BasFile
             If PF_TABLEEXISTS("SWDropSetting", 0, Nothing, True) Then
                 Try
                     PD_command_DATA.CommandText = "Alter Table SWDropSetting Add Column PostalNormal Bit Default 0"
-                    PD_command_DATA.ExecuteNonQueryAsync()
+                    PD_command_DATA.ExecuteNonQuery()
                 Catch ex As Exception
 
                 End Try
@@ -842,7 +843,7 @@ Module BasFile
             If PF_TABLEEXISTS("SWInOut", 0, Nothing, True) Then
                 Try
                     PD_command_DATA.CommandText = "Alter Table SWInOut Add Column InOutNotQuotation Bit Default 0"
-                    PD_command_DATA.ExecuteNonQueryAsync()
+                    PD_command_DATA.ExecuteNonQuery()
                 Catch ex As Exception
 
                 End Try
@@ -867,7 +868,7 @@ Module BasFile
                     ' The added column is declared NvarChar(2) and is followed by an empty quoted
                     ' literal.
                     PD_command_DATA.CommandText = "Alter Table SWInOut Add Column InOutPrintNoZeroPad  NvarChar(2) ''"
-                    PD_command_DATA.ExecuteNonQueryAsync()
+                    PD_command_DATA.ExecuteNonQuery()
                 Catch ex As Exception
 
                 End Try
@@ -890,25 +891,25 @@ Module BasFile
             If PF_TABLEEXISTS("SWInOut", 0, Nothing, True) Then
                 Try
                     PD_command_DATA.CommandText = "Alter Table SWInOut Add Column InOutFileType  NvarChar(5) ''"
-                    PD_command_DATA.ExecuteNonQueryAsync()
+                    PD_command_DATA.ExecuteNonQuery()
                 Catch ex As Exception
 
                 End Try
                 Try
                     PD_command_DATA.CommandText = "Alter Table SWInOut Add Column InOutKugiriMoji  NvarChar(5) ''"
-                    PD_command_DATA.ExecuteNonQueryAsync()
+                    PD_command_DATA.ExecuteNonQuery()
                 Catch ex As Exception
 
                 End Try
                 Try
                     PD_command_DATA.CommandText = "Alter Table SWInOut Add Column InOutQuotation  NvarChar(10) ''"
-                    PD_command_DATA.ExecuteNonQueryAsync()
+                    PD_command_DATA.ExecuteNonQuery()
                 Catch ex As Exception
 
                 End Try
                 Try
                     PD_command_DATA.CommandText = "Alter Table SWInOut Add Column InOutEncode NvarChar(10) ''"
-                    PD_command_DATA.ExecuteNonQueryAsync()
+                    PD_command_DATA.ExecuteNonQuery()
                 Catch ex As Exception
 
                 End Try
@@ -922,7 +923,7 @@ Module BasFile
                 PD_SQLWORK = "Update SWInOut Set  InoutFileType=IIf(InOutType ='Excel', 'Excel', 'Text'),InOutKugiriMoji=IIf(InOutType ='Excel', '', IIf(InOutType ='TextCsv', ',', 'Tab')),InOutQuotation=IIf(InOutNotQuotation =-1, 'Nothing', '" & Chr(34) & "'),InOutEncode=IIf(InOutType ='Excel', '', IIf(InOutType ='TextTab', 'Unicode', 'Shift-JIS'))"
                 Try
                     PD_command_DATA.CommandText = PD_SQLWORK
-                    PD_command_DATA.ExecuteNonQueryAsync()
+                    PD_command_DATA.ExecuteNonQuery()
                 Catch ex As Exception
 
                 End Try
@@ -979,42 +980,42 @@ Module BasFile
 
                 Try
                     PD_command_DATA.CommandText = "Alter Table PPPrinter Add Column Kushizashi bit Default 0"
-                    PD_command_DATA.ExecuteNonQueryAsync()
+                    PD_command_DATA.ExecuteNonQuery()
                 Catch ex As Exception
 
                 End Try
 
                 Try
                     PD_command_DATA.CommandText = "Alter Table PPPrinter Add Column Kumisu Long Default 1"
-                    PD_command_DATA.ExecuteNonQueryAsync()
+                    PD_command_DATA.ExecuteNonQuery()
                 Catch ex As Exception
 
                 End Try
 
                 Try
                     PD_command_DATA.CommandText = "Update PPPrinter set Kumisu = 1"
-                    PD_command_DATA.ExecuteNonQueryAsync()
+                    PD_command_DATA.ExecuteNonQuery()
                 Catch ex As Exception
 
                 End Try
 
                 Try
                     PD_command_DATA.CommandText = "Alter Table PLPrinter Add Column Kushizashi bit Default 0"
-                    PD_command_DATA.ExecuteNonQueryAsync()
+                    PD_command_DATA.ExecuteNonQuery()
                 Catch ex As Exception
 
                 End Try
 
                 Try
                     PD_command_DATA.CommandText = "Alter Table PLPrinter Add Column Kumisu Long Default 1"
-                    PD_command_DATA.ExecuteNonQueryAsync()
+                    PD_command_DATA.ExecuteNonQuery()
                 Catch ex As Exception
 
                 End Try
 
                 Try
                     PD_command_DATA.CommandText = "Update PLPrinter set Kumisu = 1"
-                    PD_command_DATA.ExecuteNonQueryAsync()
+                    PD_command_DATA.ExecuteNonQuery()
                 Catch ex As Exception
 
                 End Try
