@@ -139,10 +139,9 @@ L_ERR:
 
         For Ae_row = 0 To Ad_Tbl.Rows.Count - 1
 
-            ' The = comparison here is case-sensitive under the default Option Compare Binary.
-            ' PF_TABLEEXISTS matches through a RowFilter, which ignores case on a default
-            ' DataTable, so the two can disagree on the same name.
-            If Ad_Tbl.Rows(Ae_row)("Table_Name").ToString = Be_Tbl0 Then
+            ' The comparison ignores case, as PF_TABLEEXISTS does through a RowFilter on a default
+            ' DataTable, so the two agree on the same name.
+            If String.Compare(Ad_Tbl.Rows(Ae_row)("Table_Name").ToString, Be_Tbl0, True) = 0 Then
 
                 Be_Ret0 = True
                 Exit For
@@ -156,7 +155,7 @@ L_ERR:
 
         For Ae_row = 0 To Ad_Tbl.Rows.Count - 1
 
-            If Ad_Tbl.Rows(Ae_row)("Table_Name").ToString = Be_Tbl1 Then
+            If String.Compare(Ad_Tbl.Rows(Ae_row)("Table_Name").ToString, Be_Tbl1, True) = 0 Then
 
                 Be_Ret1 = True
                 Exit For
@@ -170,7 +169,7 @@ L_ERR:
 
         For Ae_row = 0 To Ad_Tbl.Rows.Count - 1
 
-            If Ad_Tbl.Rows(Ae_row)("Table_Name").ToString = Be_Tbl2 Then
+            If String.Compare(Ad_Tbl.Rows(Ae_row)("Table_Name").ToString, Be_Tbl2, True) = 0 Then
 
                 Be_Ret2 = True
                 Exit For
@@ -184,7 +183,7 @@ L_ERR:
         For Ae_row = 0 To Ad_Tbl.Rows.Count - 1
 
 
-            If Ad_Tbl.Rows(Ae_row)("Table_Name").ToString = Be_Tbl3 Then
+            If String.Compare(Ad_Tbl.Rows(Ae_row)("Table_Name").ToString, Be_Tbl3, True) = 0 Then
 
                 Be_Ret3 = True
                 Exit For
@@ -198,7 +197,7 @@ L_ERR:
         For Ae_row = 0 To Ad_Tbl.Rows.Count - 1
 
 
-            If Ad_Tbl.Rows(Ae_row)("Table_Name").ToString = Be_Tbl4 Then
+            If String.Compare(Ad_Tbl.Rows(Ae_row)("Table_Name").ToString, Be_Tbl4, True) = 0 Then
 
                 Be_Ret4 = True
                 Exit For
@@ -214,7 +213,7 @@ L_ERR:
         For Ae_row = 0 To Ad_Tbl.Rows.Count - 1
 
 
-            If Ad_Tbl.Rows(Ae_row)("Table_Name").ToString = Be_Tbl5 Then
+            If String.Compare(Ad_Tbl.Rows(Ae_row)("Table_Name").ToString, Be_Tbl5, True) = 0 Then
 
                 Be_Ret5 = True
                 Exit For
@@ -228,7 +227,7 @@ L_ERR:
         For Ae_row = 0 To Ad_Tbl.Rows.Count - 1
 
 
-            If Ad_Tbl.Rows(Ae_row)("Table_Name").ToString = Be_Tbl6 Then
+            If String.Compare(Ad_Tbl.Rows(Ae_row)("Table_Name").ToString, Be_Tbl6, True) = 0 Then
 
                 Be_Ret6 = True
                 Exit For
@@ -242,7 +241,7 @@ L_ERR:
         For Ae_row = 0 To Ad_Tbl.Rows.Count - 1
 
 
-            If Ad_Tbl.Rows(Ae_row)("Table_Name").ToString = Be_Tbl7 Then
+            If String.Compare(Ad_Tbl.Rows(Ae_row)("Table_Name").ToString, Be_Tbl7, True) = 0 Then
 
                 Be_Ret7 = True
                 Exit For
@@ -256,7 +255,7 @@ L_ERR:
         For Ae_row = 0 To Ad_Tbl.Rows.Count - 1
 
 
-            If Ad_Tbl.Rows(Ae_row)("Table_Name").ToString = Be_Tbl8 Then
+            If String.Compare(Ad_Tbl.Rows(Ae_row)("Table_Name").ToString, Be_Tbl8, True) = 0 Then
 
                 Be_Ret8 = True
                 Exit For
@@ -270,7 +269,7 @@ L_ERR:
 
         For Ae_row = 0 To Ad_Tbl.Rows.Count - 1
 
-            If Ad_Tbl.Rows(Ae_row)("Table_Name").ToString = Be_Tbl9 Then
+            If String.Compare(Ad_Tbl.Rows(Ae_row)("Table_Name").ToString, Be_Tbl9, True) = 0 Then
 
                 Be_Ret9 = True
                 Exit For
@@ -1002,9 +1001,9 @@ L_ERR:
         Dim Ac_Tbl As New DataTable
         Dim Ae_Def As New DataView
 
-        ' Ac_Tbl is the caller's own table, not a copy, so the RowFilter below is set on the
-        ' caller's DefaultView.
-        Ac_Tbl = ActTbl              'データテーブルを選択
+        ' Ac_Tbl is a copy of the caller's table, so the RowFilter and the Dispose calls below
+        ' leave the caller's table and its DefaultView as they were.
+        Ac_Tbl = ActTbl.Copy()       'データテーブルを選択
         Ae_Def = Ac_Tbl.DefaultView  'ビュー取得
 
         With Ae_Def
