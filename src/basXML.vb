@@ -227,11 +227,11 @@ ERR_PROC:
                     End Try
                     R_CHK = True
                 Case PD_SYSTEM_SETTING.sSettingXML + ":System_Setting:Font"
-                    ' A Font group such as PrintMenu is created together with its Name child. Any
-                    ' other child, such as Size, is appended to the last existing group of that
-                    ' name, so Name has to be written before Size. There is no inner Try here: an
-                    ' exception in this branch leaves the function.
-                    If lpNestName3 = CN_XML_ELEMENT_NAME Then
+                    ' A missing Font element is added first. A missing Font group such as PrintMenu
+                    ' is then created together with its child, Name or Size, and a child of an
+                    ' existing group is appended to the last group of that name.
+                    If Not XD_SETTING.Elements(lpRootName).Elements(lpNestName1).Any Then XD_SETTING.Elements(lpRootName).Last.Add(New XElement(lpNestName1))
+                    If Not XD_SETTING.Elements(lpRootName).Elements(lpNestName1).Elements(lpNestName2).Any Then
                         XE_SETTING = New XElement(lpNestName2, New XElement(lpNestName3, lpSetValue))
                         XD_SETTING.Elements(lpRootName).Elements(lpNestName1).Last.Add(XE_SETTING)
                         XD_SETTING.Save(lpFileName)
@@ -330,7 +330,7 @@ ERR_PROC:
             Case PD_SYSTEM_SETTING.sSettingXML + ":System_Setting:PreviewSize", PD_SYSTEM_SETTING.sSettingXML + ":System_Setting:PrintMenu"
                 Err.Clear()
                 PF_SETXMLSTRING("0", PD_SYSTEM_SETTING.sSettingXML, "System_Setting", lpNestName1)
-                Return ""
+                Return "0"
             Case PD_SYSTEM_SETTING.sSettingXML + ":System_Setting:MdbChangeBounds"
                 PF_SETXMLSTRING("", PD_SYSTEM_SETTING.sSettingXML, "System_Setting", "MdbChangeBounds")
                 Return ""
@@ -340,8 +340,6 @@ ERR_PROC:
             Case PD_SYSTEM_SETTING.sSettingXML + ":System_Setting:Font"
                 Select Case lpNestName2 + ":" + lpNestName3
                     Case "PrintMenu:Name"
-                        ' When the group is missing, Name must be read before Size, because only
-                        ' the Name write creates the group in PF_SETXMLSTRING.
                         PF_SETXMLSTRING(System.Drawing.SystemFonts.MenuFont.Name, PD_SYSTEM_SETTING.sSettingXML, "System_Setting", lpNestName1, lpNestName2, lpNestName3)
                         Return System.Drawing.SystemFonts.MenuFont.Name
                     Case "PrintMenu:Size"

@@ -127,6 +127,14 @@ Public Class UpdaterTests
         Answer(Box("OK"))
         Assert.Equal(MsgBoxResult.No, IxriVia.basXML.ShowXmlMessageBox(xml, "DspMessage", "fRUUpdate", "Form", "MsgBox[@Index='Missing']"))
         Assert.StartsWith("メッセージボックス内容の取得に失敗しました。", Boxes.Single())
+
+        Dim settings As String = Path.Combine(WorkDir, "Setting.xml")
+        File.WriteAllText(settings, "<System_Setting><AppEnd>ON</AppEnd></System_Setting>")
+        IxriVia.BasConst.PD_SYSTEM_SETTING.sSettingXML = settings
+        Dim size As String = IxriVia.basXML.PF_GETXMLSTRING(settings, "System_Setting", "Font", "PrintMenu", "Size")
+        Assert.Equal(SystemFonts.MenuFont.SizeInPoints.ToString, size)
+        Assert.Equal(SystemFonts.MenuFont.Name, IxriVia.basXML.PF_GETXMLSTRING(settings, "System_Setting", "Font", "PrintMenu", "Name"))
+        Assert.Equal(1, System.Xml.Linq.XDocument.Load(settings).Descendants("PrintMenu").Count)
     End Sub
 
     <Fact>
