@@ -47,7 +47,9 @@ Public Class fRUDownList
         Dim itmTmp As New ListViewItem
         ' Each backup folder name needs at least 16 characters: characters 0-13 are the run time
         ' as yyyyMMddHHmmss, 14-15 are skipped, and the rest is the version. A shorter name makes
-        ' Substring throw. Only folders holding _Update.log are listed.
+        ' Substring throw. Only folders holding _Update.log are listed; with no backup folder yet
+        ' the list stays empty.
+        If Not PF_FOLDEREXISTS("C:\SytemexData\Update") Then Exit Sub
         For Each foundDir As String In System.IO.Directory.GetDirectories("C:\SytemexData\Update")
             If PF_FILEEXISTS(foundDir & "\_Update.log") Then
                 strTmp = System.IO.Path.GetFileName(foundDir)
@@ -118,12 +120,16 @@ Public Class fRUDownList
         End If
 
 
-        ' With DoNothing, a user cancel raises no exception, so the completion message below is
-        ' shown either way. AllDialogs lets Windows ask about overwrites.
-        My.Computer.FileSystem.CopyDirectory(listFolder.SelectedItems.Item(0).SubItems(2).Text & "\UpdateBefore", _
-                                             strUpdPath, _
-                                             FileIO.UIOption.AllDialogs, _
-                                             FileIO.UICancelOption.DoNothing)
+        ' A user cancel raises OperationCanceledException, which ends here without the completion
+        ' message below. AllDialogs lets Windows ask about overwrites.
+        Try
+            My.Computer.FileSystem.CopyDirectory(listFolder.SelectedItems.Item(0).SubItems(2).Text & "\UpdateBefore", _
+                                                 strUpdPath, _
+                                                 FileIO.UIOption.AllDialogs, _
+                                                 FileIO.UICancelOption.ThrowException)
+        Catch ex As OperationCanceledException
+            Exit Sub
+        End Try
 
 
         ShowXmlMessageBox(strXmlFile, _

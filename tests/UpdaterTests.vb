@@ -213,6 +213,14 @@ Public Class UpdaterTests
 
     <Fact>
     Public Sub Version_down_lists_logged_backups_newest_first_and_restores_the_chosen_one()
+        Dim errors As New List(Of Exception)
+        AddHandler Application.ThreadException, Sub(s, e) errors.Add(e.Exception)
+        Using empty As New IxriVia.fRUDownList
+            empty.Show()
+            Assert.Empty(Find(Of ListView)(empty, "listFolder").Items)
+        End Using
+        Assert.Empty(errors)
+
         StartServer()
         Dim f = Screen()
         Answer(Box("Yes"), Box("OK"))
