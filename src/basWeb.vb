@@ -59,6 +59,7 @@ Module basWeb
             req.Method = "HEAD"
             '応答の取得
             resp = CType(req.GetResponse(), System.Net.HttpWebResponse)
+            resp.Close()
             Return True
         Catch plEX As Exception
             If Not resp Is Nothing Then
@@ -93,9 +94,9 @@ Module basWeb
                 Dim WC As New System.Net.WebClient()
                 'Uriオブジェクトを指定することによりファイルがダウンロードされる
                 Dim strWork As String = WC.DownloadString(Uri)
-                ' A body shorter than six characters makes Substring throw, which ends in the
+                ' A body shorter than eight characters makes Substring throw, which ends in the
                 ' catch below with the message box and False.
-                If "torbenor" <> strWork.Substring(0, 6).ToLower Then
+                If "torbenor" <> strWork.Substring(0, 8).ToLower Then
                     Return False
                 End If
                 strVER = strWork.Split(vbTab)
@@ -152,28 +153,31 @@ Module basWeb
             Dim dtmUPDATE As Date = IO.File.GetLastWriteTime(PD_SYSTEM_SETTING.sWorkFolder & "_MailFile.mdb")
             Dim cnnOLEDB As New Data.OleDb.OleDbConnection("PROVIDER=Microsoft.ACE.OLEDB.12.0;Data Source=" + PD_SYSTEM_SETTING.sWorkFolder & "_MailFile.mdb")
             Dim cmmOLEDB As New OleDb.OleDbCommand()
-            cmmOLEDB.Connection = cnnOLEDB
-            cnnOLEDB.Open()
-            If PF_TABLEEXISTS("_Date", 3, cnnOLEDB, True) = True Then
-                PD_SQLWORK = "Select [_Up] From _Date"
-                cmmOLEDB.CommandText() = PD_SQLWORK
-                ' A DBNull value in _Up fails the cast and lands in the outer catch, returning
-                ' False.
-                dtmUPDATE = DirectCast(cmmOLEDB.ExecuteScalarAsync.Result, Date)
-            Else
-                PD_SQLWORK = "CREATE TABLE _Date (ID INTEGER IDENTITY(1,1) PRIMARY KEY,_Up DateTime)"
-                cmmOLEDB.CommandText() = PD_SQLWORK
-                cmmOLEDB.ExecuteNonQuery()
-                PD_SQLWORK = "Insert Into _Date (_Up) Values(?)"
-                cmmOLEDB.CommandText() = PD_SQLWORK
-                cmmOLEDB.Parameters.Add("@Up", OleDb.OleDbType.Date).Value = dtmUPDATE
-                cmmOLEDB.ExecuteNonQuery()
+            Try
+                cmmOLEDB.Connection = cnnOLEDB
+                cnnOLEDB.Open()
+                If PF_TABLEEXISTS("_Date", 3, cnnOLEDB, True) = True Then
+                    PD_SQLWORK = "Select [_Up] From _Date"
+                    cmmOLEDB.CommandText() = PD_SQLWORK
+                    ' A DBNull value in _Up fails the cast and lands in the outer catch, returning
+                    ' False, after the Finally below has closed the connection.
+                    dtmUPDATE = DirectCast(cmmOLEDB.ExecuteScalarAsync.Result, Date)
+                Else
+                    PD_SQLWORK = "CREATE TABLE _Date (ID INTEGER IDENTITY(1,1) PRIMARY KEY,_Up DateTime)"
+                    cmmOLEDB.CommandText() = PD_SQLWORK
+                    cmmOLEDB.ExecuteNonQuery()
+                    PD_SQLWORK = "Insert Into _Date (_Up) Values(?)"
+                    cmmOLEDB.CommandText() = PD_SQLWORK
+                    cmmOLEDB.Parameters.Add("@Up", OleDb.OleDbType.Date).Value = dtmUPDATE
+                    cmmOLEDB.ExecuteNonQuery()
 
-            End If
+                End If
 
-            cnnOLEDB.Close()
-            cmmOLEDB.Dispose()
-            cnnOLEDB.Dispose()
+            Finally
+                cnnOLEDB.Close()
+                cmmOLEDB.Dispose()
+                cnnOLEDB.Dispose()
+            End Try
 
             Dim strVER() As String = Nothing
             Dim strWorkURL As String = PF_GETXMLSELECTNODESINNERTEXT(PD_SYSTEM_SETTING.sRunMessageXML,
@@ -191,7 +195,7 @@ Module basWeb
                 Dim WC As New System.Net.WebClient()
                 'Uriオブジェクトを指定することによりファイルがダウンロードされる
                 Dim strWork As String = WC.DownloadString(Uri)
-                If "torbenor" <> strWork.Substring(0, 6).ToLower Then
+                If "torbenor" <> strWork.Substring(0, 8).ToLower Then
                     Return False
                 End If
                 strVER = strWork.Split(vbTab)

@@ -21,6 +21,9 @@ Public Class UpdaterTests
     Public Sub Screen_shows_installed_and_offered_versions_and_warns_when_offer_is_not_newer()
         Offer("1.1.0.0", Notes)
         StartServer()
+        IxriVia.BasConst.PD_SYSTEM_SETTING.sUpdateCheck = True
+        IxriVia.BasConst.PD_SYSTEM_SETTING.sRunMessageXML = Path.Combine(AppDir, "TorbenorRun.xml")
+        Assert.True(IxriVia.basWeb.PF_UPDATECHECK())
         Dim f = Screen()
         Assert.Equal(Msg("fRUUpdate", "Control", "Item[@Index='labelStatus']", "Text").Replace("_VERSION_", "1.0.0.0"), Find(Of Label)(f, "labelStatus").Text)
         Assert.Equal(Notes, Find(Of RichTextBox)(f, "rtxtNewest").Text)
