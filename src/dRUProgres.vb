@@ -43,18 +43,18 @@ Public Class dRUProgres
         S_FOLDER = "C:\SytemexData\Update\" & Now().ToString("yyyyMMddHHmmss") & "_V" & csOldVer
         System.IO.Directory.CreateDirectory(S_FOLDER & "\" & "DownLoad")
 
-        'アップデートファイルをコピーする
-        sPath = S_FOLDER & "\" & "DownLoad\TorbenorUpdate.zip"
-        System.IO.File.Copy(csFolder & "\Torbenor-Update", sPath, True)
-
-        Me.labelBackup.Text = "現システム退避"
         Try
+            'アップデートファイルをコピーする
+            sPath = S_FOLDER & "\" & "DownLoad\TorbenorUpdate.zip"
+            System.IO.File.Copy(csFolder & "\Torbenor-Update", sPath, True)
+
+            Me.labelBackup.Text = "現システム退避"
             'システムをまず退避する
             sPath = My.Application.Info.DirectoryPath
             If BasFile.PF_FILEEXISTS(sPath & "\Torbenor-AP.exe") = False Then
                 sPath = Environment.GetFolderPath(Environment.SpecialFolder.ProgramFilesX86).ToString & "\Sytemex\楽送"
             End If
-            My.Computer.FileSystem.CopyDirectory(sPath, S_FOLDER & "\UpdateBefore", FileIO.UIOption.AllDialogs, FileIO.UICancelOption.DoNothing)
+            My.Computer.FileSystem.CopyDirectory(sPath, S_FOLDER & "\UpdateBefore", FileIO.UIOption.AllDialogs, FileIO.UICancelOption.ThrowException)
             If BasFile.PF_FILEEXISTS(S_FOLDER & "\UpdateBefore\IxriVia.exe") Then
                 My.Computer.FileSystem.DeleteFile(S_FOLDER & "\UpdateBefore\IxriVia.exe")
             End If
@@ -151,9 +151,9 @@ Public Class dRUProgres
                 'システムをまず退避する
                 sPath = My.Application.Info.DirectoryPath
                 If BasFile.PF_FILEEXISTS(sPath & "\Torbenor-AP.exe") = False Then
-                    sPath = "C:\Program Files (x86)\Sytemex\楽送"
+                    sPath = Environment.GetFolderPath(Environment.SpecialFolder.ProgramFilesX86).ToString & "\Sytemex\楽送"
                 End If
-                My.Computer.FileSystem.CopyDirectory(sPath, S_FOLDER & "\UpdateBefore", FileIO.UIOption.AllDialogs, FileIO.UICancelOption.DoNothing)
+                My.Computer.FileSystem.CopyDirectory(sPath, S_FOLDER & "\UpdateBefore", FileIO.UIOption.AllDialogs, FileIO.UICancelOption.ThrowException)
                 If BasFile.PF_FILEEXISTS(S_FOLDER & "\UpdateBefore\IxriVia.exe") Then
                     My.Computer.FileSystem.DeleteFile(S_FOLDER & "\UpdateBefore\IxriVia.exe")
                 End If

@@ -95,6 +95,7 @@ Public Class fRUUpdate
             ' show garbled release notes.
             Dim r As New StreamReader(gLocalFolder & "\" & GetFileName, System.Text.Encoding.GetEncoding("shift_jis"))
             Dim str As String = r.ReadToEnd
+            r.Close()
             ' The version text is tab-separated. Index 1 must hold the new version and index 3 the
             ' release notes, so it needs at least four fields.
             S_VERTEXT = str.Split(vbTab)
