@@ -30,7 +30,7 @@ Public Class fRUUpdate
         ' entries. The match ignores case.
         If 1 < CMDArgs.Length Then '自動でバージョンアップを行う場合の処理分岐用引数を受け取っているなら
             For Lc_CNT As Integer = 0 To CMDArgs.Length - 1
-                If CMDArgs(Lc_CNT).ToString.ToLower = "/torbenor-ap-autoret" Then
+                If CMDArgs(Lc_CNT).ToLower = "/torbenor-ap-autoret" Then
                     S_AUTO = True
                 End If
             Next Lc_CNT
@@ -40,8 +40,7 @@ Public Class fRUUpdate
         Me.Text = basXML.PF_GETXMLSELECTNODESINNERTEXT(strXmlFile, "DspMessage", Me.Name, "Form", "Text") & "(" & PD_FILEVERSION & ")"
         Me.Font = SystemFonts.MenuFont
         ' The menu font is enlarged by 10%; for example, 9pt becomes 9.9pt.
-        Dim NewFont As New Font(Me.Font.Name, Me.Font.Size * 1.1)
-        Me.Font = NewFont
+        Me.Font = New Font(Me.Font.Name, Me.Font.Size * 1.1)
 
         '現在のバージョン(古いバージョン)を取得する
         Dim strExePath As String = My.Application.Info.DirectoryPath
@@ -74,26 +73,26 @@ Public Class fRUUpdate
             FBD.RootFolder = Environment.SpecialFolder.Desktop
             FBD.Description = basXML.PF_GETXMLSELECTNODESINNERTEXT(strXmlFile, "DspMessage", Me.Name, "Form", "Dialog", "Text")
             FBD.ShowDialog()
-            Dim gLocalFolder As String = FBD.SelectedPath
-            S_FOLDER = gLocalFolder
+            Dim LocalFolder As String = FBD.SelectedPath
+            S_FOLDER = LocalFolder
             'パスの文字列から先頭へ向かい　最初に発見した「/」から最後までの部分文字列を取得する
-            Dim GetFileName As String = ""
+            Dim VerFileName As String = ""
             ' This scans back from the end to the last "/" and keeps the text after it as the
             ' local file name. If there is no "/", the name stays empty and the existence check
             ' below fails.
             For Cnt As Integer = VerFileURL.Length - 1 To 0 Step -1
                 If "/" = VerFileURL.Substring(Cnt, 1) Then
-                    GetFileName = VerFileURL.Substring(Cnt + 1)
+                    VerFileName = VerFileURL.Substring(Cnt + 1)
                     Exit For
                 End If
             Next Cnt
-            If basFile.PF_FILEEXISTS(gLocalFolder & "\" & GetFileName) = False Then
+            If basFile.PF_FILEEXISTS(LocalFolder & "\" & VerFileName) = False Then
                 basXML.ShowXmlMessageBox(strXmlFile, "DspMessage", Me.Name, "Form", "MsgBox" & basXML.PF_XMLSTRING_INDEX("LocalFileErr"))
                 End
             End If
             ' The local version file is read as Shift_JIS. Files saved in another encoding will
             ' show garbled release notes.
-            Dim r As New StreamReader(gLocalFolder & "\" & GetFileName, System.Text.Encoding.GetEncoding("shift_jis"))
+            Dim r As New StreamReader(LocalFolder & "\" & VerFileName, System.Text.Encoding.GetEncoding("shift_jis"))
             Dim str As String = r.ReadToEnd
             r.Close()
             ' The version text is tab-separated. Index 1 must hold the new version and index 3 the
@@ -109,15 +108,14 @@ Public Class fRUUpdate
             If NewVer <= OldVers Then
                 Call basXML.ShowXmlMessageBox(strXmlFile, "DspMessage", Me.Name, "Form", "MsgBox" & basXML.PF_XMLSTRING_INDEX("VerCheck"))
             End If
-            rtxtNewest.Text = S_VERTEXT(3).ToString
+            rtxtNewest.Text = S_VERTEXT(3)
         Else
             'オンラインなら　インターネット上のテキストファイルから情報を取得する
             Dim VerURI As New System.Uri(VerFileURL)
             Try
                 ' DownloadString is synchronous, so the form stays unresponsive until the download
                 ' finishes or fails.
-                Dim strVERTEXT As String = downloadClient.DownloadString(VerURI)
-                S_VERTEXT = strVERTEXT.Split(vbTab)
+                S_VERTEXT = downloadClient.DownloadString(VerURI).Split(vbTab)
             Catch DLERR As Exception
                 basXML.ShowXmlMessageBox(strXmlFile, "DspMessage", Me.Name, "Form", "MsgBox" & basXML.PF_XMLSTRING_INDEX("LoadErr"))
                 End
@@ -129,7 +127,7 @@ Public Class fRUUpdate
             If NewVer <= OldVers Then
                 basXML.ShowXmlMessageBox(strXmlFile, "DspMessage", Me.Name, "Form", "MsgBox" & basXML.PF_XMLSTRING_INDEX("VerCheck"))
             End If
-            rtxtNewest.Text = S_VERTEXT(3).ToString
+            rtxtNewest.Text = S_VERTEXT(3)
         End If
         'C:\SytemexData\Updateがなければソフトのバージョンダウンを無効にする
         If Not basFile.PF_FOLDEREXISTS("C:\SytemexData\Update") Then
@@ -185,8 +183,7 @@ Public Class fRUUpdate
             End If
             Dim VerURI As New System.Uri(VerFileURL)
             Try
-                Dim strVERTEXT As String = downloadClient.DownloadString(VerURI)
-                S_VERTEXT = strVERTEXT.Split(vbTab)
+                S_VERTEXT = downloadClient.DownloadString(VerURI).Split(vbTab)
             Catch DLERR As Exception
                 basXML.ShowXmlMessageBox(strXmlFile, "DspMessage", Me.Name, "Form", "MsgBox" & basXML.PF_XMLSTRING_INDEX("LoadErr"))
                 Exit Sub
@@ -212,7 +209,7 @@ Public Class fRUUpdate
                         ' The main application is restarted with its own return argument, and this
                         ' updater exits. Exit Sub keeps the rest of this handler from touching the
                         ' closing form.
-                        Dim proc As Process = Process.Start(My.Application.Info.DirectoryPath & "\Torbenor-AP.exe", "/UpdateSystem-Ret")
+                        Process.Start(My.Application.Info.DirectoryPath & "\Torbenor-AP.exe", "/UpdateSystem-Ret")
                         Application.Exit()
                         Exit Sub
                     End If
