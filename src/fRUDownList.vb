@@ -23,7 +23,7 @@ Public Class fRUDownList
                                                                "Text")
         Me.Font = SystemFonts.MenuFont
         ' The font is 10% above the menu font, e.g. 9pt becomes 9.9pt.
-        Me.Font = New Font(Me.Font.Name, CSng(Me.Font.Size * 1.1))
+        Me.Font = New Font(Me.Font.Name, Me.Font.Size * 1.1)
         labelHint.Text = PF_GETXMLSELECTNODESINNERTEXT(strXmlFile, _
                                                        "DspMessage", _
                                                        Me.Name, _
@@ -43,8 +43,8 @@ Public Class fRUDownList
                                                          "Item" & PF_XMLSTRING_INDEX("buttonClose"), _
                                                          "Text")
 
-        Dim strTmp As String = Nothing
-        Dim itmTmp As New ListViewItem
+        Dim strFolderName As String = Nothing
+        Dim itmFolder As ListViewItem
         ' Each backup folder name needs at least 16 characters: characters 0-13 are the run time
         ' as yyyyMMddHHmmss, 14-15 are skipped, and the rest is the version. A shorter name makes
         ' Substring throw. Only folders holding _Update.log are listed; with no backup folder yet
@@ -52,17 +52,17 @@ Public Class fRUDownList
         If Not PF_FOLDEREXISTS("C:\SytemexData\Update") Then Exit Sub
         For Each foundDir As String In System.IO.Directory.GetDirectories("C:\SytemexData\Update")
             If PF_FILEEXISTS(foundDir & "\_Update.log") Then
-                strTmp = System.IO.Path.GetFileName(foundDir)
-                itmTmp = New ListViewItem
+                strFolderName = System.IO.Path.GetFileName(foundDir)
+                itmFolder = New ListViewItem
                 ':::::楽送－ＡＰの実行日時
-                itmTmp.Text = strTmp.Substring(0, 4) & "/" & strTmp.Substring(4, 2) & "/" & strTmp.Substring(6, 2) & " " & _
-                    strTmp.Substring(8, 2) & ":" & strTmp.Substring(10, 2) & ":" & strTmp.Substring(12, 2)
+                itmFolder.Text = strFolderName.Substring(0, 4) & "/" & strFolderName.Substring(4, 2) & "/" & strFolderName.Substring(6, 2) & " " & _
+                    strFolderName.Substring(8, 2) & ":" & strFolderName.Substring(10, 2) & ":" & strFolderName.Substring(12, 2)
                 ':::::楽送－ＡＰのシステムVer
-                itmTmp.SubItems.Add(strTmp.Substring(16))
+                itmFolder.SubItems.Add(strFolderName.Substring(16))
                 ':::::フォルダのフルパスを隠し列として追加
-                itmTmp.SubItems.Add(foundDir)
+                itmFolder.SubItems.Add(foundDir)
                 ':::::listにセット
-                listFolder.Items.Add(itmTmp)
+                listFolder.Items.Add(itmFolder)
             End If
         Next
 
