@@ -33,9 +33,9 @@ Public Class dRUProgres
 
     Private Sub S_RET_UPDATELOCAL()
         Dim sPath As String
-        Dim sPath2 As String
+        Dim sNewName As String
         Dim sZipPath As String
-        Dim sFild As String
+        Dim sExtractFolder As String
 
         'キャンセルは不可
         Me.buttonCancel.Enabled = False
@@ -52,7 +52,7 @@ Public Class dRUProgres
             'システムをまず退避する
             sPath = My.Application.Info.DirectoryPath
             If BasFile.PF_FILEEXISTS(sPath & "\Torbenor-AP.exe") = False Then
-                sPath = Environment.GetFolderPath(Environment.SpecialFolder.ProgramFilesX86).ToString & "\Sytemex\楽送"
+                sPath = Environment.GetFolderPath(Environment.SpecialFolder.ProgramFilesX86) & "\Sytemex\楽送"
             End If
             My.Computer.FileSystem.CopyDirectory(sPath, S_FOLDER & "\UpdateBefore", FileIO.UIOption.AllDialogs, FileIO.UICancelOption.ThrowException)
             If BasFile.PF_FILEEXISTS(S_FOLDER & "\UpdateBefore\IxriVia.exe") Then
@@ -62,37 +62,37 @@ Public Class dRUProgres
             'ファイルを解凍する
             Me.labelBackup.Text = "ファイル解凍"
             sZipPath = S_FOLDER & "\" & "DownLoad\TorbenorUpdate.zip"
-            sFild = "DownLoad"
-            ZipFile.ExtractToDirectory(sZipPath, S_FOLDER & "\" & sFild, System.Text.Encoding.GetEncoding("shift_jis"))
+            sExtractFolder = "DownLoad"
+            ZipFile.ExtractToDirectory(sZipPath, S_FOLDER & "\" & sExtractFolder, System.Text.Encoding.GetEncoding("shift_jis"))
 
-            sPath2 = Nothing
+            sNewName = Nothing
             For i As Integer = 4 To csVerText.Length - 1
-                Select Case (csVerText(i).ToString)
+                Select Case csVerText(i)
                     Case "Torbenor-AP", "Torbenor-CV", "Torbenor-JB"
-                        sPath2 = csVerText(i).ToString & ".exe"
+                        sNewName = csVerText(i) & ".exe"
                     Case "楽送"
-                        sPath2 = csVerText(i).ToString & ".mdb"
+                        sNewName = csVerText(i) & ".mdb"
                     Case "楽送マニュアル", "楽送DMEditionマニュアル"
-                        sPath2 = csVerText(i).ToString & ".pdf"
+                        sNewName = csVerText(i) & ".pdf"
                     Case "VBBarCode4.BarCode.2", "VBBarCode4.BarCode.4"
-                        sPath2 = csVerText(i).ToString & ".dll"
+                        sNewName = csVerText(i) & ".dll"
                     Case Else
-                        sPath2 = csVerText(i).ToString & ".xml"
+                        sNewName = csVerText(i) & ".xml"
                 End Select
-                If BasFile.PF_FILEEXISTS(S_FOLDER & "\" & sFild & "\Torbenor-Update\" & csVerText(i).ToString) = True Then
-                    My.Computer.FileSystem.RenameFile(S_FOLDER & "\" & sFild & "\Torbenor-Update\" & csVerText(i).ToString, sPath2)
+                If BasFile.PF_FILEEXISTS(S_FOLDER & "\" & sExtractFolder & "\Torbenor-Update\" & csVerText(i)) = True Then
+                    My.Computer.FileSystem.RenameFile(S_FOLDER & "\" & sExtractFolder & "\Torbenor-Update\" & csVerText(i), sNewName)
                 End If
             Next
 
             '更新
             Me.labelBackup.Text = "システムアップデート"
-            My.Computer.FileSystem.CopyDirectory(S_FOLDER & "\" & sFild & "\Torbenor-Update", sPath, FileIO.UIOption.OnlyErrorDialogs, FileIO.UICancelOption.DoNothing)
+            My.Computer.FileSystem.CopyDirectory(S_FOLDER & "\" & sExtractFolder & "\Torbenor-Update", sPath, FileIO.UIOption.OnlyErrorDialogs, FileIO.UICancelOption.DoNothing)
 
             'ログ
             Dim sLog As New StreamWriter(S_FOLDER & "\_Update.log", False, System.Text.Encoding.GetEncoding("shift_jis"))
             sLog.WriteLine(DateTime.Now.ToString)
             For i As Integer = 0 To csVerText.Length - 1
-                sLog.WriteLine(csVerText(i).ToString)
+                sLog.WriteLine(csVerText(i))
             Next
             sLog.Close()
 
@@ -131,9 +131,9 @@ Public Class dRUProgres
 
     Private Sub downloadClient_DownloadFileCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.AsyncCompletedEventArgs) Handles downloadClient.DownloadFileCompleted
         Dim sPath As String
-        Dim sPath2 As String
+        Dim sNewName As String
         Dim sZipPath As String
-        Dim sFild As String
+        Dim sExtractFolder As String
 
         If e.Cancelled Then
             BasXML.ShowXmlMessageBox(strXmlFile, "DspMessage", Me.Name, "Control", "Item" & PF_XMLSTRING_INDEX("buttonCancel"), "MsgBox" & PF_XMLSTRING_INDEX("Cancel"))
@@ -151,7 +151,7 @@ Public Class dRUProgres
                 'システムをまず退避する
                 sPath = My.Application.Info.DirectoryPath
                 If BasFile.PF_FILEEXISTS(sPath & "\Torbenor-AP.exe") = False Then
-                    sPath = Environment.GetFolderPath(Environment.SpecialFolder.ProgramFilesX86).ToString & "\Sytemex\楽送"
+                    sPath = Environment.GetFolderPath(Environment.SpecialFolder.ProgramFilesX86) & "\Sytemex\楽送"
                 End If
                 My.Computer.FileSystem.CopyDirectory(sPath, S_FOLDER & "\UpdateBefore", FileIO.UIOption.AllDialogs, FileIO.UICancelOption.ThrowException)
                 If BasFile.PF_FILEEXISTS(S_FOLDER & "\UpdateBefore\IxriVia.exe") Then
@@ -161,37 +161,37 @@ Public Class dRUProgres
                 'ファイルを解凍する
                 Me.labelBackup.Text = "ファイル解凍"
                 sZipPath = S_FOLDER & "\" & "DownLoad\TorbenorUpdate.zip"
-                sFild = "DownLoad"
-                ZipFile.ExtractToDirectory(sZipPath, S_FOLDER & "\" & sFild, System.Text.Encoding.GetEncoding("shift_jis"))
+                sExtractFolder = "DownLoad"
+                ZipFile.ExtractToDirectory(sZipPath, S_FOLDER & "\" & sExtractFolder, System.Text.Encoding.GetEncoding("shift_jis"))
 
-                sPath2 = Nothing
+                sNewName = Nothing
                 For i As Integer = 4 To csVerText.Length - 1
-                    Select Case (csVerText(i).ToString)
+                    Select Case csVerText(i)
                         Case "Torbenor-AP", "Torbenor-CV", "Torbenor-JB"
-                            sPath2 = csVerText(i).ToString & ".exe"
+                            sNewName = csVerText(i) & ".exe"
                         Case "楽送"
-                            sPath2 = csVerText(i).ToString & ".mdb"
+                            sNewName = csVerText(i) & ".mdb"
                         Case "楽送マニュアル", "楽送DMEditionマニュアル"
-                            sPath2 = csVerText(i).ToString & ".pdf"
+                            sNewName = csVerText(i) & ".pdf"
                         Case "VBBarCode4.BarCode.2", "VBBarCode4.BarCode.4"
-                            sPath2 = csVerText(i).ToString & ".dll"
+                            sNewName = csVerText(i) & ".dll"
                         Case Else
-                            sPath2 = csVerText(i).ToString & ".xml"
+                            sNewName = csVerText(i) & ".xml"
                     End Select
-                    If BasFile.PF_FILEEXISTS(S_FOLDER & "\" & sFild & "\Torbenor-Update\" & csVerText(i).ToString) = True Then
-                        My.Computer.FileSystem.RenameFile(S_FOLDER & "\" & sFild & "\Torbenor-Update\" & csVerText(i).ToString, sPath2)
+                    If BasFile.PF_FILEEXISTS(S_FOLDER & "\" & sExtractFolder & "\Torbenor-Update\" & csVerText(i)) = True Then
+                        My.Computer.FileSystem.RenameFile(S_FOLDER & "\" & sExtractFolder & "\Torbenor-Update\" & csVerText(i), sNewName)
                     End If
                 Next
 
                 '更新
                 Me.labelBackup.Text = "システムアップデート"
-                My.Computer.FileSystem.CopyDirectory(S_FOLDER & "\" & sFild & "\Torbenor-Update", sPath, FileIO.UIOption.OnlyErrorDialogs, FileIO.UICancelOption.DoNothing)
+                My.Computer.FileSystem.CopyDirectory(S_FOLDER & "\" & sExtractFolder & "\Torbenor-Update", sPath, FileIO.UIOption.OnlyErrorDialogs, FileIO.UICancelOption.DoNothing)
 
                 'ログ
                 Dim sLog As New StreamWriter(S_FOLDER & "\_Update.log", False, System.Text.Encoding.GetEncoding("shift_jis"))
                 sLog.WriteLine(DateTime.Now.ToString)
                 For i As Integer = 0 To csVerText.Length - 1
-                    sLog.WriteLine(csVerText(i).ToString)
+                    sLog.WriteLine(csVerText(i))
                 Next
                 sLog.Close()
 
