@@ -21,12 +21,11 @@ Module basWeb
                 ' The result has Unspecified kind and is not converted.
                 strWork = strWork.Replace(" JST", "").Replace(vbLf, "")
                 WC.Dispose()
-                Dim result As DateTime = DateTime.ParseExact(
+                Return DateTime.ParseExact(
     strWork,
     "ddd MMM d HH':'mm':'ss yyyy",
     System.Globalization.DateTimeFormatInfo.InvariantInfo,
     System.Globalization.DateTimeStyles.None)
-                Return result
             Catch exCOM As Exception
                 ' Any failure, or no connection, falls back to the local clock, so callers always
                 ' receive a date.
@@ -208,11 +207,11 @@ Module basWeb
                 Return False
             End Try
             '更新日付を比べる
-            If strVER(1).ToString > dtmUPDATE.ToString("yyyy/MM/dd") Then
+            If strVER(1) > dtmUPDATE.ToString("yyyy/MM/dd") Then
                 Return True
             Else
                 ' dtmWeb is set only when no update is found; on True it keeps the caller's value.
-                dtmWeb = CDate(strVER(1).ToString)
+                dtmWeb = CDate(strVER(1))
                 Return False
             End If
         Catch plEX As Exception
