@@ -393,7 +393,6 @@ ERR_PROC:
         ' included. <A>abc</A> gives 1, and <A><B/><C/></A> gives 2. A missing path returns 0, the
         ' same as an empty node.
         Try
-            Dim root As System.Xml.XmlElement = document.DocumentElement
             ' ノードを選択する
             If lpNestName10 <> Nothing Then
                 ' The path has no leading "/", so it is evaluated from the document node and
@@ -440,61 +439,61 @@ ERR_PROC:
         Dim root As System.Xml.XmlElement = document.DocumentElement
 
         '■ドキュメントルートのTEST要素を取得する。　昇順に記述する
-        Dim test As System.Xml.XmlNodeList = root.GetElementsByTagName(lpNestName1)
+        Dim nodes1 As System.Xml.XmlNodeList = root.GetElementsByTagName(lpNestName1)
         ' GetElementsByTagName matches at any depth, so a same-named element nested deeper is
         ' matched too. An empty or Nothing name returns the first list as it is.
         If lpNestName2 = Nothing Then
-            Return test
+            Return nodes1
         End If
         ' If a level yields no elements, its loop body never runs and execution falls through into
         ' ERR_PROC with no error set. The user then sees an empty box, then the error box, and
         ' Nothing is returned.
-        For Each testLeaf As System.Xml.XmlElement In test
-            Dim test2 As System.Xml.XmlNodeList = testLeaf.GetElementsByTagName(lpNestName2)
+        For Each leaf1 As System.Xml.XmlElement In nodes1
+            Dim nodes2 As System.Xml.XmlNodeList = leaf1.GetElementsByTagName(lpNestName2)
             If lpNestName3 = Nothing Then
-                Return test2
+                Return nodes2
             End If
 
-            For Each test2Leaf As System.Xml.XmlElement In test2
-                Dim test3 As System.Xml.XmlNodeList = test2Leaf.GetElementsByTagName(lpNestName3)
+            For Each leaf2 As System.Xml.XmlElement In nodes2
+                Dim nodes3 As System.Xml.XmlNodeList = leaf2.GetElementsByTagName(lpNestName3)
                 If lpNestName4 = Nothing Then
-                    Return test3
+                    Return nodes3
                 End If
-                For Each test3Leaf As System.Xml.XmlElement In test3
-                    Dim test4 As System.Xml.XmlNodeList = test3Leaf.GetElementsByTagName(lpNestName4)
+                For Each leaf3 As System.Xml.XmlElement In nodes3
+                    Dim nodes4 As System.Xml.XmlNodeList = leaf3.GetElementsByTagName(lpNestName4)
                     If lpNestName5 = Nothing Then
-                        Return test4
+                        Return nodes4
                     End If
-                    For Each test4Leaf As System.Xml.XmlElement In test4
-                        Dim test5 As System.Xml.XmlNodeList = test4Leaf.GetElementsByTagName(lpNestName5)
+                    For Each leaf4 As System.Xml.XmlElement In nodes4
+                        Dim nodes5 As System.Xml.XmlNodeList = leaf4.GetElementsByTagName(lpNestName5)
                         If lpNestName6 = Nothing Then
-                            Return test5
+                            Return nodes5
                         End If
-                        For Each test5Leaf As System.Xml.XmlElement In test5
-                            Dim test6 As System.Xml.XmlNodeList = test5Leaf.GetElementsByTagName(lpNestName6)
+                        For Each leaf5 As System.Xml.XmlElement In nodes5
+                            Dim nodes6 As System.Xml.XmlNodeList = leaf5.GetElementsByTagName(lpNestName6)
                             If lpNestName7 = Nothing Then
-                                Return test6
+                                Return nodes6
                             End If
-                            For Each test6Leaf As System.Xml.XmlElement In test6
-                                Dim test7 As System.Xml.XmlNodeList = test6Leaf.GetElementsByTagName(lpNestName7)
+                            For Each leaf6 As System.Xml.XmlElement In nodes6
+                                Dim nodes7 As System.Xml.XmlNodeList = leaf6.GetElementsByTagName(lpNestName7)
                                 If lpNestName8 = Nothing Then
-                                    Return test7
+                                    Return nodes7
                                 End If
-                                For Each test7Leaf As System.Xml.XmlElement In test7
-                                    Dim test8 As System.Xml.XmlNodeList = test7Leaf.GetElementsByTagName(lpNestName8)
+                                For Each leaf7 As System.Xml.XmlElement In nodes7
+                                    Dim nodes8 As System.Xml.XmlNodeList = leaf7.GetElementsByTagName(lpNestName8)
                                     If lpNestName9 = Nothing Then
-                                        Return test8
+                                        Return nodes8
                                     End If
-                                    For Each test8Leaft As System.Xml.XmlElement In test8
-                                        Dim test9 As System.Xml.XmlNodeList = test8Leaft.GetElementsByTagName(lpNestName9)
+                                    For Each leaf8 As System.Xml.XmlElement In nodes8
+                                        Dim nodes9 As System.Xml.XmlNodeList = leaf8.GetElementsByTagName(lpNestName9)
                                         If lpNestName10 = Nothing Then
-                                            Return test9
+                                            Return nodes9
                                         End If
-                                        For Each test9Leaft As System.Xml.XmlElement In test9
-                                            Dim test10 As System.Xml.XmlNodeList = test9Leaft.GetElementsByTagName(lpNestName10)
+                                        For Each leaf9 As System.Xml.XmlElement In nodes9
+                                            Dim nodes10 As System.Xml.XmlNodeList = leaf9.GetElementsByTagName(lpNestName10)
                                             ' This returns inside the first iteration, so at every
                                             ' level only the first match is followed.
-                                            Return test10
+                                            Return nodes10
                                         Next
 
                                     Next
@@ -736,18 +735,18 @@ ERR_PROC:
         End If
 
         ' Only the first node matching the path is cleared; other matches stay as they are.
-        Dim testLeaf As XmlElement = document.SelectNodes(selectstring)(0)
+        Dim targetNode As XmlElement = document.SelectNodes(selectstring)(0)
 
-        ' GetElementsByTagName matches delName at any depth below testLeaf, not only direct
+        ' GetElementsByTagName matches delName at any depth below targetNode, not only direct
         ' children.
-        Dim test As System.Xml.XmlNodeList = testLeaf.GetElementsByTagName(delName)
+        Dim delNodes As System.Xml.XmlNodeList = targetNode.GetElementsByTagName(delName)
 
-        If test.Count > 0 Then
-            For i As Integer = 0 To test.Count - 1
+        If delNodes.Count > 0 Then
+            For i As Integer = 0 To delNodes.Count - 1
                 ' The list from GetElementsByTagName is live, so each removal shifts the rest
                 ' down. Removing Item(0) Count times empties it, where Item(i) would skip every
-                ' second node. RemoveChild only accepts direct children of testLeaf.
-                testLeaf.RemoveChild(test.Item(0))
+                ' second node. RemoveChild only accepts direct children of targetNode.
+                targetNode.RemoveChild(delNodes.Item(0))
             Next
         End If
 
@@ -827,10 +826,6 @@ ERR_PROC:
     Public Const CN_XML_ELEMENT_DROPDOWN As String = "DropDownItem"
 
     Public Const CN_XML_ELEMENT_INDEX As String = "Index"
-    ''' <summary>
-    ''' PF_SETXMLSTRING compares against this to decide whether a whole Font group has to be
-    ''' created.
-    ''' </summary>
     Public Const CN_XML_ELEMENT_NAME As String = "Name"
 
     ''' <summary>
