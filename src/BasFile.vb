@@ -124,7 +124,7 @@ Module BasFile
         Dim i, n, k As Integer
         Dim oSchema As DataTable
         Dim strSqlAlter, strTableName As String
-        Dim strMsg As String
+        Dim strColumnName As String
         Dim strPrefix, strFolder, strFile As String
         Dim iFormNo, iSettingNo As Integer
         Dim nBackCols As Integer
@@ -241,13 +241,13 @@ Module BasFile
                 ' and every later version region are skipped on this run. sDataFolder is joined
                 ' without a separator, so it must end with "\". For example, "D:\Data\" and "Main"
                 ' give "D:\Data\_PrinterSetting\Main\".
-                strFolder = PD_SYSTEM_SETTING.sDataFolder & "_PrinterSetting\" & PD_SYSTEM_SETTING.sMdbName & "\"
+                strFolder = PD_SYSTEM_SETTING.sDataFolder & CN_PRINTERSETTING_FOLDER & PD_SYSTEM_SETTING.sMdbName & "\"
                 ' PF_FOLDEREXISTS returns False for a missing folder, so a database without saved
                 ' printer settings ends the upgrade run here.
                 If Not PF_FOLDEREXISTS(strFolder) Then Return
 
                 strTableName = "PPPrinter"
-                strPrefix = "Form"
+                strPrefix = CN_PRINTERSETTING_FILE_FORM
                 PD_SQLWORK = "SELECT * FROM " & strTableName
                 oPrnAdapter = New OleDbDataAdapter(PD_SQLWORK, PD_connection_DATA)
                 ' The command builder supplies the UPDATE command that Update uses. It can only do
@@ -265,7 +265,7 @@ Module BasFile
                         ' "Form00012003.dat" here and "List00012003.dat" for PLPrinter. DirectCast
                         ' needs both columns to hold a non-null Int32; anything else throws
                         ' InvalidCastException.
-                        strFile = Path.Combine(strFolder, strPrefix & iFormNo.ToString("00000") & iSettingNo.ToString("000") & ".dat")
+                        strFile = Path.Combine(strFolder, strPrefix & iFormNo.ToString(CN_NODIGIT_IMAGETABLE) & iSettingNo.ToString(CN_NODIGIT_PRINTERSETTING) & ".dat")
                         If File.Exists(strFile) Then
                             Using oStream As New FileStream(strFile, FileMode.Open, FileAccess.Read)
                                 ' The upper bound is Length - 1, so the array holds exactly Length
@@ -284,7 +284,7 @@ Module BasFile
                 oPrnAdapter.Update(oPrnTable)
 
                 strTableName = "PLPrinter"
-                strPrefix = "List"
+                strPrefix = CN_PRINTERSETTING_FILE_LIST
                 PD_SQLWORK = "SELECT * FROM " & strTableName
                 oPrnAdapter = New OleDbDataAdapter(PD_SQLWORK, PD_connection_DATA)
                 oBuilder = New OleDbCommandBuilder(oPrnAdapter)
@@ -295,7 +295,7 @@ Module BasFile
                     For i = 0 To n
                         iFormNo = DirectCast(oPrnTable.Rows(i).Item("PFormNo"), Integer)
                         iSettingNo = DirectCast(oPrnTable.Rows(i).Item("SettingNo"), Integer)
-                        strFile = Path.Combine(strFolder, strPrefix & iFormNo.ToString("00000") & iSettingNo.ToString("000") & ".dat")
+                        strFile = Path.Combine(strFolder, strPrefix & iFormNo.ToString(CN_NODIGIT_IMAGETABLE) & iSettingNo.ToString(CN_NODIGIT_PRINTERSETTING) & ".dat")
                         If File.Exists(strFile) Then
                             Using oStream As New FileStream(strFile, FileMode.Open, FileAccess.Read)
                                 bytData = New Byte(CInt(oStream.Length - 1)) {}
@@ -788,19 +788,19 @@ Module BasFile
                 strTableName = ""
                 k = oTable.Columns.Count - 1
                 For i = 0 To k
-                    strMsg = oTable.Columns(i).ColumnName.ToString()
+                    strColumnName = oTable.Columns(i).ColumnName
                     ' The insert column list leaves out AutoNo and Lengs, so the rebuilt table
                     ' generates those itself. For example, AutoNo, ImgName, ImgX gives "ImgName,
                     ' ImgX". Every listed column must also exist in PPImg, or the insert at the
                     ' rebuild fails.
-                    Select Case strMsg
+                    Select Case strColumnName
                         Case "AutoNo", "Lengs"
                             'nothing
                         Case Else
                             If "" <> strTableName Then
                                 strTableName &= ", "
                             End If
-                            strTableName &= oTable.Columns(i).ColumnName.ToString()
+                            strTableName &= oTable.Columns(i).ColumnName
                     End Select
                 Next
                 oTable.Dispose()
