@@ -97,7 +97,7 @@ Public Class dRUProgres
             sLog.Close()
 
             'アップデートが済んだよ
-            BasXML.ShowXmlMessageBox(strXmlFile, "DspMessage", Me.Name, "Form", "MsgBox" & PF_XMLSTRING_INDEX("Complet"))
+            basXML.ShowXmlMessageBox(strXmlFile, "DspMessage", Me.Name, "Form", "MsgBox" & PF_XMLSTRING_INDEX("Complet"))
             Me.DialogResult = System.Windows.Forms.DialogResult.OK
         Catch ex As Exception
             MsgBox(Err.Description)
@@ -136,10 +136,10 @@ Public Class dRUProgres
         Dim sExtractFolder As String
 
         If e.Cancelled Then
-            BasXML.ShowXmlMessageBox(strXmlFile, "DspMessage", Me.Name, "Control", "Item" & PF_XMLSTRING_INDEX("buttonCancel"), "MsgBox" & PF_XMLSTRING_INDEX("Cancel"))
+            basXML.ShowXmlMessageBox(strXmlFile, "DspMessage", Me.Name, "Control", "Item" & PF_XMLSTRING_INDEX("buttonCancel"), "MsgBox" & PF_XMLSTRING_INDEX("Cancel"))
         ElseIf Not e.Error Is Nothing Then
-            Dim tmpXML As BasXML.PD_XML_MSGBOX_TYPE
-            tmpXML = BasXML.GetXmlMessageBox(strXmlFile, "DspMessage", Me.Name, "Form", "MsgBox" & PF_XMLSTRING_INDEX("ErrDownLoad"))
+            Dim tmpXML As basXML.PD_XML_MSGBOX_TYPE
+            tmpXML = basXML.GetXmlMessageBox(strXmlFile, "DspMessage", Me.Name, "Form", "MsgBox" & PF_XMLSTRING_INDEX("ErrDownLoad"))
             MsgBox(tmpXML.sMSGTEXT & vbCrLf & "エラー内容:" & e.Error.Message, tmpXML.sMSGSTYLE, tmpXML.sMSGTITLE)
             Me.Close()
         Else
@@ -196,7 +196,7 @@ Public Class dRUProgres
                 sLog.Close()
 
                 'アップデートが済んだよ
-                BasXML.ShowXmlMessageBox(strXmlFile, "DspMessage", Me.Name, "Form", "MsgBox" & PF_XMLSTRING_INDEX("Complet"))
+                basXML.ShowXmlMessageBox(strXmlFile, "DspMessage", Me.Name, "Form", "MsgBox" & PF_XMLSTRING_INDEX("Complet"))
                 Me.DialogResult = System.Windows.Forms.DialogResult.OK
 
             Catch ex As Exception
@@ -220,10 +220,10 @@ Public Class dRUProgres
         Else
             strXmlFile = "C:\VS2013\APNet\bin\TorbenorRun.xml"
         End If
-        Me.Text = BasXML.PF_GETXMLSELECTNODESINNERTEXT(strXmlFile, "DspMessage", Me.Name, "Form", "Text")
-        Me.labelBackup.Text = BasXML.PF_GETXMLSELECTNODESINNERTEXT(strXmlFile, "DspMessage", Me.Name, "Control", "Item" & PF_XMLSTRING_INDEX("labelBackup"), "Text")
-        Me.ToolTip1.SetToolTip(Me.buttonCancel, BasXML.PF_GETXMLSELECTNODESINNERTEXT(strXmlFile, "DspMessage", Me.Name, "Control", "Item" & PF_XMLSTRING_INDEX("buttonCancel"), "ToolTip"))
-        Me.buttonCancel.Text = BasXML.PF_GETXMLSELECTNODESINNERTEXT(strXmlFile, "DspMessage", Me.Name, "Control", "Item" & PF_XMLSTRING_INDEX("buttonCancel"), "Text")
+        Me.Text = basXML.PF_GETXMLSELECTNODESINNERTEXT(strXmlFile, "DspMessage", Me.Name, "Form", "Text")
+        Me.labelBackup.Text = basXML.PF_GETXMLSELECTNODESINNERTEXT(strXmlFile, "DspMessage", Me.Name, "Control", "Item" & PF_XMLSTRING_INDEX("labelBackup"), "Text")
+        Me.ToolTip1.SetToolTip(Me.buttonCancel, basXML.PF_GETXMLSELECTNODESINNERTEXT(strXmlFile, "DspMessage", Me.Name, "Control", "Item" & PF_XMLSTRING_INDEX("buttonCancel"), "ToolTip"))
+        Me.buttonCancel.Text = basXML.PF_GETXMLSELECTNODESINNERTEXT(strXmlFile, "DspMessage", Me.Name, "Control", "Item" & PF_XMLSTRING_INDEX("buttonCancel"), "Text")
         Me.Visible = True
 
         Select Case customSyori
@@ -239,7 +239,7 @@ Public Class dRUProgres
     End Sub
 
     Private Sub S_RET_CANCEL()
-        If MsgBoxResult.No = BasXML.ShowXmlMessageBox(strXmlFile, "DspMessage", Me.Name, "Control", "Item" & PF_XMLSTRING_INDEX("buttonCancel"), "MsgBox" & PF_XMLSTRING_INDEX("Run")) Then
+        If MsgBoxResult.No = basXML.ShowXmlMessageBox(strXmlFile, "DspMessage", Me.Name, "Control", "Item" & PF_XMLSTRING_INDEX("buttonCancel"), "MsgBox" & PF_XMLSTRING_INDEX("Run")) Then
             Return
         End If
         downloadClient.CancelAsync()

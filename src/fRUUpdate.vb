@@ -16,7 +16,7 @@ Public Class fRUUpdate
         PD_FILEVERSION = "Ver:" & AsmVer.FileVersion.ToString '自動発行の製品バージョンを画面インフォに出力するための変数に値を入れる
 
         'すべての動作のベースであるRakusoRun.xmlの設定経路
-        If basFile.PF_FILEEXISTS(My.Application.Info.DirectoryPath & "\TorbenorRun.xml") = True Then
+        If BasFile.PF_FILEEXISTS(My.Application.Info.DirectoryPath & "\TorbenorRun.xml") = True Then
             strXmlFile = My.Application.Info.DirectoryPath & "\TorbenorRun.xml"
         Else
             ' This fixed path is used when TorbenorRun.xml is not beside the executable. All screen
@@ -44,7 +44,7 @@ Public Class fRUUpdate
 
         '現在のバージョン(古いバージョン)を取得する
         Dim strExePath As String = My.Application.Info.DirectoryPath
-        If basFile.PF_FILEEXISTS(strExePath & "\Torbenor-AP.exe") = False Then
+        If BasFile.PF_FILEEXISTS(strExePath & "\Torbenor-AP.exe") = False Then
             ' The installed version is read from Torbenor-AP.exe, falling back to the fixed folder
             ' when it is not beside this program.
             strExePath = "C:\VS2013\ApNet\Bin"
@@ -86,7 +86,7 @@ Public Class fRUUpdate
                     Exit For
                 End If
             Next Cnt
-            If basFile.PF_FILEEXISTS(LocalFolder & "\" & VerFileName) = False Then
+            If BasFile.PF_FILEEXISTS(LocalFolder & "\" & VerFileName) = False Then
                 basXML.ShowXmlMessageBox(strXmlFile, "DspMessage", Me.Name, "Form", "MsgBox" & basXML.PF_XMLSTRING_INDEX("LocalFileErr"))
                 End
             End If
@@ -130,7 +130,7 @@ Public Class fRUUpdate
             rtxtNewest.Text = S_VERTEXT(3)
         End If
         'C:\SytemexData\Updateがなければソフトのバージョンダウンを無効にする
-        If Not basFile.PF_FOLDEREXISTS("C:\SytemexData\Update") Then
+        If Not BasFile.PF_FOLDEREXISTS("C:\SytemexData\Update") Then
             buttonDown.Enabled = False
         End If
     End Sub
@@ -160,14 +160,14 @@ Public Class fRUUpdate
             ' next comparison then use the new executable rather than the version shown at load.
             If System.Windows.Forms.DialogResult.OK = SyncForm.ShowDialog Then
                 'すべての動作のベースであるRakusoRun.xmlの設定経路
-                If basFile.PF_FILEEXISTS(My.Application.Info.DirectoryPath & "\TorbenorRun.xml") = True Then
+                If BasFile.PF_FILEEXISTS(My.Application.Info.DirectoryPath & "\TorbenorRun.xml") = True Then
                     strXmlFile = My.Application.Info.DirectoryPath & "\TorbenorRun.xml"
                 Else
                     strXmlFile = "C:\VS2013\APNet\bin\TorbenorRun.xml"
                 End If
                 '現在のバージョン(古いバージョン)を取得する
                 Dim strExePath As String = My.Application.Info.DirectoryPath
-                If basFile.PF_FILEEXISTS(strExePath & "\Torbenor-AP.exe") = False Then
+                If BasFile.PF_FILEEXISTS(strExePath & "\Torbenor-AP.exe") = False Then
                     strExePath = "C:\VS2013\ApNet\Bin"
                 End If
                 Dim OldVER As System.Diagnostics.FileVersionInfo = System.Diagnostics.FileVersionInfo.GetVersionInfo(strExePath & "\Torbenor-AP.exe")
@@ -215,14 +215,14 @@ Public Class fRUUpdate
                     End If
                 End If
                 'すべての動作のベースであるRakusoRun.xmlの設定経路
-                If basFile.PF_FILEEXISTS(My.Application.Info.DirectoryPath & "\TorbenorRun.xml") = True Then
+                If BasFile.PF_FILEEXISTS(My.Application.Info.DirectoryPath & "\TorbenorRun.xml") = True Then
                     strXmlFile = My.Application.Info.DirectoryPath & "\TorbenorRun.xml"
                 Else
                     strXmlFile = "C:\VS2013\APNet\bin\TorbenorRun.xml"
                 End If
                 '現在のバージョン(古いバージョン)を取得する
                 Dim strExePath As String = My.Application.Info.DirectoryPath
-                If basFile.PF_FILEEXISTS(strExePath & "\Torbenor-AP.exe") = False Then
+                If BasFile.PF_FILEEXISTS(strExePath & "\Torbenor-AP.exe") = False Then
                     strExePath = "C:\VS2013\ApNet\Bin"
                 End If
                 Dim OldVER As System.Diagnostics.FileVersionInfo = System.Diagnostics.FileVersionInfo.GetVersionInfo(strExePath & "\Torbenor-AP.exe")
@@ -231,7 +231,7 @@ Public Class fRUUpdate
             End If
         End If
         'C:\SytemexData\Updateがなければソフトのバージョンダウンを無効にする
-        If Not basFile.PF_FOLDEREXISTS("C:\SytemexData\Update") Then
+        If Not BasFile.PF_FOLDEREXISTS("C:\SytemexData\Update") Then
             buttonDown.Enabled = False
         Else
             buttonDown.Enabled = True
